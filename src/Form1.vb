@@ -35,60 +35,61 @@ Public Class Form1
 
         If (InttType = &HD1) Then
             ' Every driver call locks Me so the ISR and the button handlers never call the card at
-            ' the same time.
+            ' the same time. The reply is handled under the same lock, which Timer1_Tick takes too
+            ' before it moves and clears I8120W_Info.
             SyncLock Me
                 szLen = I8120_ReceiveCmd(Slot, receive_byte, wReadLen)
-            End SyncLock
 
-            Select Case szLen
-                ' Both 0 and &H1A add no error text, but only 0 goes on to process the reply.
-                Case 0, &H1A
-                Case Else
-                    I8120W_Info = "Recevie command from I-8120W fail, error code " + szLen.ToString() + vbCrLf
-            End Select
-            If (szLen = 0) Then
+                Select Case szLen
+                    ' Both 0 and &H1A add no error text, but only 0 goes on to process the reply.
+                    Case 0, &H1A
+                    Case Else
+                        I8120W_Info = "Recevie command from I-8120W fail, error code " + szLen.ToString() + vbCrLf
+                End Select
+                If (szLen = 0) Then
 
-                ' When the second byte of the reply is 67, the node table is read from DPRAM. Any
-                ' other reply is shown as ASCII text.
-                If (receive_byte(1) = Convert.ToByte(67)) Then
+                    ' When the second byte of the reply is 67, the node table is read from DPRAM. Any
+                    ' other reply is shown as ASCII text.
+                    If (receive_byte(1) = Convert.ToByte(67)) Then
 
-                    SyncLock Me
-                        szLen = I8120_DPRAMReadMultiByte(Slot, 0, receive_byte, &HB00)
-                    End SyncLock
+                        SyncLock Me
+                            szLen = I8120_DPRAMReadMultiByte(Slot, 0, receive_byte, &HB00)
+                        End SyncLock
 
-                    If (szLen = 0) Then
-                        ' szLen is reused as a flag here: it stays 1 only if every node status
-                        ' byte is zero.
-                        szLen = 1
+                        If (szLen = 0) Then
+                            ' szLen is reused as a flag here: it stays 1 only if every node status
+                            ' byte is zero.
+                            szLen = 1
 
-                        For i As Integer = 1 To 127
-                            ' Each node record is 22 bytes at offset i*22: a status byte, then
-                            ' five UInt32 fields at +2, +6, +10, +14 and +18. Node 127 ends at
-                            ' 2794+18+4 = 2816, exactly the &HB00 bytes read.
-                            dwCommand = receive_byte(i * 22)
-                            If (dwCommand <> 0) Then
-                                szLen = 0
-                                I8120W_Info += "Node[" + i.ToString("D3") + "]: NodeStatus[" + dwCommand.ToString("X2") + "], Type[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &H2).ToString("X8") + "], VID[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &H6).ToString("X8") + "], PCode[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &HA).ToString("X8") + "], RevNo[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &HE).ToString("X8") + "], SN[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &H12).ToString("X8") + "]" + vbCrLf
+                            For i As Integer = 1 To 127
+                                ' Each node record is 22 bytes at offset i*22: a status byte, then
+                                ' five UInt32 fields at +2, +6, +10, +14 and +18. Node 127 ends at
+                                ' 2794+18+4 = 2816, exactly the &HB00 bytes read.
+                                dwCommand = receive_byte(i * 22)
+                                If (dwCommand <> 0) Then
+                                    szLen = 0
+                                    I8120W_Info += "Node[" + i.ToString("D3") + "]: NodeStatus[" + dwCommand.ToString("X2") + "], Type[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &H2).ToString("X8") + "], VID[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &H6).ToString("X8") + "], PCode[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &HA).ToString("X8") + "], RevNo[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &HE).ToString("X8") + "], SN[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &H12).ToString("X8") + "]" + vbCrLf
+                                End If
+                            Next
+
+
+                            If (szLen = 1) Then
+                                I8120W_Info = "No CANopen node is detected!" & vbCrLf
                             End If
-                        Next
 
-
-                        If (szLen = 1) Then
-                            I8120W_Info = "No CANopen node is detected!" & vbCrLf
+                        Else
+                            I8120W_Info = "Read DPRAM from I-8120W fail, error code " + szLen.ToString() + vbCrLf
                         End If
-
                     Else
-                        I8120W_Info = "Read DPRAM from I-8120W fail, error code " + szLen.ToString() + vbCrLf
+                        ' Replies of &H200 bytes or more are dropped without a message.
+                        If (wReadLen < &H200) Then
+                            receive_byte(wReadLen) = 0
+                            I8120W_Info += System.Text.ASCIIEncoding.ASCII.GetString(receive_byte, 0, wReadLen) + vbCrLf
+                        End If
                     End If
-                Else
-                    ' Replies of &H200 bytes or more are dropped without a message.
-                    If (wReadLen < &H200) Then
-                        receive_byte(wReadLen) = 0
-                        I8120W_Info += System.Text.ASCIIEncoding.ASCII.GetString(receive_byte, 0, wReadLen) + vbCrLf
-                    End If
-                End If
 
-            End If
+                End If
+            End SyncLock
 
         End If
 
@@ -169,6 +170,10 @@ Public Class Form1
         SyncLock Me
             res = I8120_InstallUserISR(Slot, MyIntt)
         End SyncLock
+        If (res <> 0) Then
+            MessageBox.Show("I-8120 InstallUserISR Error, Error Code = " & Str(res))
+            Return
+        End If
         ' Display polling starts only once the ISR is installed.
         Timer1.Enabled = True
         Me.Text = "CANopen Demo For User-defined Firmware at Slot " + Slot.ToString()
@@ -196,10 +201,12 @@ Public Class Form1
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
-        If (I8120W_Info.Length <> 0) Then
-            Text_Receive.Text = I8120W_Info
-            I8120W_Info = ""
-        End If
+        SyncLock Me
+            If (I8120W_Info.Length <> 0) Then
+                Text_Receive.Text = I8120W_Info
+                I8120W_Info = ""
+            End If
+        End SyncLock
     End Sub
 
     Private Sub Btn_Send_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Send.Click
