@@ -26,9 +26,9 @@ Public Class Form1
     Public Sub MyDPRAMIntt()
         Dim receive_byte As Byte()
         Dim InttType As Byte
-        Dim szLen As Integer
+        Dim res As Integer
         Dim wReadLen As UInt16
-        Dim dwCommand As UInt16
+        Dim NodeStatus As UInt16
 
         ReDim receive_byte(&HB00)
         I8120_ReadUserInttType(Slot, InttType)
@@ -38,47 +38,47 @@ Public Class Form1
             ' the same time. The reply is handled under the same lock, which Timer1_Tick takes too
             ' before it moves and clears I8120W_Info.
             SyncLock Me
-                szLen = I8120_ReceiveCmd(Slot, receive_byte, wReadLen)
+                res = I8120_ReceiveCmd(Slot, receive_byte, wReadLen)
 
-                Select Case szLen
+                Select Case res
                     ' Both 0 and &H1A add no error text, but only 0 goes on to process the reply.
                     Case 0, &H1A
                     Case Else
-                        I8120W_Info = "Recevie command from I-8120W fail, error code " + szLen.ToString() + vbCrLf
+                        I8120W_Info = "Recevie command from I-8120W fail, error code " + res.ToString() + vbCrLf
                 End Select
-                If (szLen = 0) Then
+                If (res = 0) Then
 
                     ' When the second byte of the reply is 67, the node table is read from DPRAM. Any
                     ' other reply is shown as ASCII text.
                     If (receive_byte(1) = Convert.ToByte(67)) Then
 
                         SyncLock Me
-                            szLen = I8120_DPRAMReadMultiByte(Slot, 0, receive_byte, &HB00)
+                            res = I8120_DPRAMReadMultiByte(Slot, 0, receive_byte, &HB00)
                         End SyncLock
 
-                        If (szLen = 0) Then
-                            ' szLen is reused as a flag here: it stays 1 only if every node status
+                        If (res = 0) Then
+                            ' res is reused as a flag here: it stays 1 only if every node status
                             ' byte is zero.
-                            szLen = 1
+                            res = 1
 
                             For i As Integer = 1 To 127
                                 ' Each node record is 22 bytes at offset i*22: a status byte, then
                                 ' five UInt32 fields at +2, +6, +10, +14 and +18. Node 127 ends at
                                 ' 2794+18+4 = 2816, exactly the &HB00 bytes read.
-                                dwCommand = receive_byte(i * 22)
-                                If (dwCommand <> 0) Then
-                                    szLen = 0
-                                    I8120W_Info += "Node[" + i.ToString("D3") + "]: NodeStatus[" + dwCommand.ToString("X2") + "], Type[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &H2).ToString("X8") + "], VID[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &H6).ToString("X8") + "], PCode[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &HA).ToString("X8") + "], RevNo[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &HE).ToString("X8") + "], SN[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &H12).ToString("X8") + "]" + vbCrLf
+                                NodeStatus = receive_byte(i * 22)
+                                If (NodeStatus <> 0) Then
+                                    res = 0
+                                    I8120W_Info += "Node[" + i.ToString("D3") + "]: NodeStatus[" + NodeStatus.ToString("X2") + "], Type[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &H2).ToString("X8") + "], VID[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &H6).ToString("X8") + "], PCode[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &HA).ToString("X8") + "], RevNo[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &HE).ToString("X8") + "], SN[" + BitConverter.ToUInt32(receive_byte, (i * 22) + &H12).ToString("X8") + "]" + vbCrLf
                                 End If
                             Next
 
 
-                            If (szLen = 1) Then
+                            If (res = 1) Then
                                 I8120W_Info = "No CANopen node is detected!" & vbCrLf
                             End If
 
                         Else
-                            I8120W_Info = "Read DPRAM from I-8120W fail, error code " + szLen.ToString() + vbCrLf
+                            I8120W_Info = "Read DPRAM from I-8120W fail, error code " + res.ToString() + vbCrLf
                         End If
                     Else
                         ' Replies of &H200 bytes or more are dropped without a message.
