@@ -50,11 +50,9 @@ Public Class Form1
 
                     ' When the second byte of the reply is 67, the node table is read from DPRAM. Any
                     ' other reply is shown as ASCII text.
-                    If (receive_byte(1) = Convert.ToByte(67)) Then
+                    If (receive_byte(1) = 67) Then
 
-                        SyncLock Me
-                            res = I8120_DPRAMReadMultiByte(Slot, 0, receive_byte, &HB00)
-                        End SyncLock
+                        res = I8120_DPRAMReadMultiByte(Slot, 0, receive_byte, &HB00)
 
                         If (res = 0) Then
                             ' res is reused as a flag here: it stays 1 only if every node status
@@ -99,7 +97,7 @@ Public Class Form1
     ''' <summary>
     ''' Held in a field so the delegate stays reachable for as long as the form.
     ''' </summary>
-    Private MyIntt As Object = New I8120.UserISR(AddressOf MyDPRAMIntt)
+    Private MyIntt As I8120.UserISR = New I8120.UserISR(AddressOf MyDPRAMIntt)
 
     Private Sub Combo_Slot_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Combo_Slot.SelectedIndexChanged
         ' The card at the old slot is restored before switching, so Init has to be pressed again
@@ -145,7 +143,7 @@ Public Class Form1
 
         ' Up to five tries with a 1000 timeout each.
         TimeOutCount = 5
-        SendBuf(0) = Convert.ToByte(73)
+        SendBuf(0) = 73
         While (TimeOutCount > 0)
             SyncLock Me
                 res = I8120_SendReceiveCmd(Slot, 1, SendBuf, 1, ReceiveBuf, ReadLen, 1000)
@@ -212,10 +210,8 @@ Public Class Form1
     Private Sub Btn_Send_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Send.Click
         Dim res As Integer
         Dim SendBuf As Byte()
-        ReDim SendBuf(100)
 
-        ' GetBytes replaces the buffer. ASCII gives one byte per character, so the text length
-        ' equals the byte count.
+        ' ASCII gives one byte per character, so the text length equals the byte count.
         SendBuf = System.Text.ASCIIEncoding.ASCII.GetBytes(Text_Send.Text)
         res = Text_Send.Text.Length
 
